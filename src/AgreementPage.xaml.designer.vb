@@ -1,0 +1,108 @@
+Option Strict On
+Option Explicit On
+
+
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Public Class AgreementPage
+    Inherits System.Windows.Controls.Page
+
+    '''<summary>
+    '''LayoutRoot コントロール。
+    '''</summary>
+    '''<remarks>
+    '''自動生成フィールド。
+    '''変更するには、フィールドの宣言をコード ファイルから
+    '''デザイナー ファイルに移動します。
+    '''</remarks>
+    Friend WithEvents LayoutRoot As Global.System.Windows.Controls.Grid
+
+    '''<summary>
+    '''Grid1 コントロール。
+    '''</summary>
+    '''<remarks>
+    '''自動生成フィールド。
+    '''変更するには、フィールドの宣言をコード ファイルから
+    '''デザイナー ファイルに移動します。
+    '''</remarks>
+    Friend WithEvents Grid1 As Global.System.Windows.Controls.Grid
+
+    '''<summary>
+    '''Rectangle1 コントロール。
+    '''</summary>
+    '''<remarks>
+    '''自動生成フィールド。
+    '''変更するには、フィールドの宣言をコード ファイルから
+    '''デザイナー ファイルに移動します。
+    '''</remarks>
+    Friend WithEvents Rectangle1 As Global.System.Windows.Shapes.Rectangle
+
+    '''<summary>
+    '''Grid2 コントロール。
+    '''</summary>
+    '''<remarks>
+    '''自動生成フィールド。
+    '''変更するには、フィールドの宣言をコード ファイルから
+    '''デザイナー ファイルに移動します。
+    '''</remarks>
+    Friend WithEvents Grid2 As Global.System.Windows.Controls.Grid
+
+    '''<summary>
+    '''ctlPageTitleNavigator コントロール。
+    '''</summary>
+    '''<remarks>
+    '''自動生成フィールド。
+    '''変更するには、フィールドの宣言をコード ファイルから
+    '''デザイナー ファイルに移動します。
+    '''</remarks>
+    Friend WithEvents ctlPageTitleNavigator As Global.LorvaRio.PageTitleNavigator
+
+    '''<summary>
+    '''webMain コントロール。
+    '''</summary>
+    '''<remarks>
+    '''自動生成フィールド。
+    '''変更するには、フィールドの宣言をコード ファイルから
+    '''デザイナー ファイルに移動します。
+    '''</remarks>
+    Friend WithEvents webMain As Global.System.Windows.Controls.WebBrowser
+
+    '''<summary>
+    '''Grid5 コントロール。
+    '''</summary>
+    '''<remarks>
+    '''自動生成フィールド。
+    '''変更するには、フィールドの宣言をコード ファイルから
+    '''デザイナー ファイルに移動します。
+    '''</remarks>
+    Friend WithEvents Grid5 As Global.System.Windows.Controls.Grid
+
+    '''<summary>
+    '''ctlPageBackNavigator コントロール。
+    '''</summary>
+    '''<remarks>
+    '''自動生成フィールド。
+    '''変更するには、フィールドの宣言をコード ファイルから
+    '''デザイナー ファイルに移動します。
+    '''</remarks>
+    Friend WithEvents ctlPageBackNavigator As Global.LorvaRio.PageBackNavigator
+
+    '''<summary>
+    '''lsvLeftMenu コントロール。
+    '''</summary>
+    '''<remarks>
+    '''自動生成フィールド。
+    '''変更するには、フィールドの宣言をコード ファイルから
+    '''デザイナー ファイルに移動します。
+    '''</remarks>
+    Friend WithEvents lsvLeftMenu As Global.System.Windows.Controls.ListBox
+
+    '''<summary>
+    '''ctlAlertDialogBox コントロール。
+    '''</summary>
+    '''<remarks>
+    '''自動生成フィールド。
+    '''変更するには、フィールドの宣言をコード ファイルから
+    '''デザイナー ファイルに移動します。
+    '''</remarks>
+    Friend WithEvents ctlAlertDialogBox As Global.LorvaRio.AlertDialogBox
+End Class
