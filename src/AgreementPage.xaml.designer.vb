@@ -105,4 +105,28 @@ Partial Public Class AgreementPage
     '''デザイナー ファイルに移動します。
     '''</remarks>
     Friend WithEvents ctlAlertDialogBox As Global.LorvaRio.AlertDialogBox
+
+    Private _contentLoaded As Boolean
+
+    '''<summary>
+    '''InitializeComponent
+    '''</summary>
+    <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
+    Public Sub InitializeComponent()
+        If _contentLoaded Then
+            Return
+        End If
+        _contentLoaded = true
+        Global.System.Windows.Application.LoadComponent(Me, New Global.System.Uri("/LorvaRio;component/UserPage/AgreementPage.xaml", Global.System.UriKind.Relative))
+        Me.LayoutRoot = CType(Me.FindName("LayoutRoot"),Global.System.Windows.Controls.Grid)
+        Me.Grid1 = CType(Me.FindName("Grid1"),Global.System.Windows.Controls.Grid)
+        Me.Rectangle1 = CType(Me.FindName("Rectangle1"),Global.System.Windows.Shapes.Rectangle)
+        Me.Grid2 = CType(Me.FindName("Grid2"),Global.System.Windows.Controls.Grid)
+        Me.ctlPageTitleNavigator = CType(Me.FindName("ctlPageTitleNavigator"),Global.LorvaRio.PageTitleNavigator)
+        Me.webMain = CType(Me.FindName("webMain"),Global.System.Windows.Controls.WebBrowser)
+        Me.Grid5 = CType(Me.FindName("Grid5"),Global.System.Windows.Controls.Grid)
+        Me.ctlPageBackNavigator = CType(Me.FindName("ctlPageBackNavigator"),Global.LorvaRio.PageBackNavigator)
+        Me.lsvLeftMenu = CType(Me.FindName("lsvLeftMenu"),Global.System.Windows.Controls.ListBox)
+        Me.ctlAlertDialogBox = CType(Me.FindName("ctlAlertDialogBox"),Global.LorvaRio.AlertDialogBox)
+    End Sub
 End Class

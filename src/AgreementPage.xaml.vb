@@ -79,7 +79,7 @@ Public Class AgreementPage
 
     End Sub
 
-    Protected Overrides Sub OnNavigatedTo(e As System.Windows.Navigation.NavigationEventArgs)
+    Protected Sub OnNavigatedTo(e As System.Windows.Navigation.NavigationEventArgs)
 
     End Sub
 

@@ -68,7 +68,7 @@ Partial Public Class HelpPage
     ''' Left empty and without the base call, so arriving here by navigation starts no load; pages
     ''' load only from menu events.
     ''' </summary>
-    Protected Overrides Sub OnNavigatedTo(ByVal e As System.Windows.Navigation.NavigationEventArgs)
+    Protected Sub OnNavigatedTo(ByVal e As System.Windows.Navigation.NavigationEventArgs)
         Return
     End Sub
 #End Region

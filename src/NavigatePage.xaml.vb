@@ -254,7 +254,7 @@ Partial Public Class NavigatePage
 
     End Sub
 
-    Protected Overrides Sub OnNavigatedTo(ByVal e As System.Windows.Navigation.NavigationEventArgs)
+    Protected Sub OnNavigatedTo(ByVal e As System.Windows.Navigation.NavigationEventArgs)
 
     End Sub
 
