@@ -3,6 +3,10 @@ Imports System.Windows.Controls
 
 Partial Public Class SelectFolderDialog
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     '★☆ UI操作関連 ☆★
     Public Sub Show(strTitle As String, strMessage As String, objCallBackAction As Action(Of String), Optional strTargetPath As String = "")
 
