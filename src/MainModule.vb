@@ -231,23 +231,31 @@ Module MainModule
     End Sub
 
     Public Sub ShowHelpPage()
-        Static objHelpPage As New HelpPage
-        MainContentControl.Content = objHelpPage
+        If PageObjectHelpPage Is Nothing Then
+            PageObjectHelpPage = New HelpPage
+        End If
+        MainContentControl.Content = PageObjectHelpPage
     End Sub
 
     Public Sub ShowAgreementPage()
-        Static objAgreementPage As New AgreementPage
-        MainContentControl.Content = objAgreementPage
+        If PageObjectAgreementPage Is Nothing Then
+            PageObjectAgreementPage = New AgreementPage
+        End If
+        MainContentControl.Content = PageObjectAgreementPage
     End Sub
 
     Public Sub ShowInformationPage()
-        Static objInformationPage As New InformationPage
-        MainContentControl.Content = objInformationPage
+        If PageObjectInformationPage Is Nothing Then
+            PageObjectInformationPage = New InformationPage
+        End If
+        MainContentControl.Content = PageObjectInformationPage
     End Sub
 
     Public Sub ShowSettingsPage()
-        Static objSettingsPage As New SettingsPage
-        MainContentControl.Content = objSettingsPage
+        If PageObjectSettingsPage Is Nothing Then
+            PageObjectSettingsPage = New SettingsPage
+        End If
+        MainContentControl.Content = PageObjectSettingsPage
     End Sub
 
     '商品一覧（種類ごとに１つ）

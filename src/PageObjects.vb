@@ -10,6 +10,10 @@ Module PageObjects
     Public PageObjectRecordList As RecordListPage
     '商品一覧（種類 "ppv"・"download" ごと）
     Public PageObjectProductList As New Dictionary(Of String, ProductListPage)
+    Public PageObjectHelpPage As HelpPage
+    Public PageObjectAgreementPage As AgreementPage
+    Public PageObjectInformationPage As InformationPage
+    Public PageObjectSettingsPage As SettingsPage
     Public PageObjectMediaPlayer As MediaPlayer
     Public MediaPlayerControl As MediaPlayer
     'ページを表示する領域（Page は Window か Frame にしか置けないため Frame）
