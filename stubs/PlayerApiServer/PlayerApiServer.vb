@@ -75,7 +75,9 @@ Public Class PlayerApiServer
             Try
                 Serve(objContext)
             Catch ex As Exception
-                Reply(objContext, 500, "text/plain; charset=utf-8", ex.Message)
+                '読めない要求などは接続を切る（応答済みの場合も落ちないように）
+                Console.WriteLine(ex.Message)
+                objContext.Response.Abort()
             End Try
         Loop
     End Sub
@@ -353,7 +355,7 @@ Public Class PlayerApiServer
             strTitle = "お知らせ"
             strBody = "<ul>" & String.Concat(objData.Root.Element("Notices").Elements.Select(
                 Function(x) "<li>" & DateTime.ParseExact(V(x, "Date"), "yyyyMMddHHmmss", Globalization.CultureInfo.InvariantCulture).ToString("yyyy/MM/dd") &
-                            "　" & WebUtility.HtmlEncode(V(x, "Title")) & "</li>")) & "</ul>"
+                            "　" & Global.System.Security.SecurityElement.Escape(V(x, "Title")) & "</li>")) & "</ul>"
         ElseIf strPath.EndsWith("/site/main") Then
             strTitle = "会員ページ"
             strBody = "<p>ご購入履歴・お気に入り・ご契約中の見放題プランを確認できます。</p><p><a href=""../"">トップへ戻る</a></p>"
