@@ -226,6 +226,12 @@ Module MainModule
 #End Region
 
 #Region "画面切替"
+    ''' <summary>
+    ''' メイン画面（MainPage）。バックグラウンド処理の応答処理が Dispatcher を使うため、WPF の無い環境でも
+    ''' それらが読み込めるよう Object で持つ（遅延バインディング）。
+    ''' </summary>
+    Public PageObjectMainPage As Object
+
     Public Sub ShowNavigatePage()
         MainContentControl.Content = PageObjectNavigatePage
     End Sub

@@ -4,7 +4,6 @@ Imports System.Windows.Controls
 ''' 画面オブジェクト。WPF の型を持つフィールドはこのモジュールだけに置く。
 ''' </summary>
 Module PageObjects
-    Public PageObjectMainPage As MainPage
     Public PageObjectNavigatePage As NavigatePage
     Public PageObjectChapterList As ChapterListPage
     Public PageObjectRecordList As RecordListPage
