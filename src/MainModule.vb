@@ -269,29 +269,27 @@ Module MainModule
         If Not PageObjectProductList.ContainsKey(strPlayFileType) Then
             PageObjectProductList(strPlayFileType) = New ProductListPage(strPlayFileType)
         End If
-        MainContentControl.Content = PageObjectProductList(strPlayFileType)
-        SetPageLastCheckInfo("productlist" & strPlayFileType)
-        '確認済みになったページのバッジを消す
-        LoadWorker.UpdateNewArrivalsCountAllPage()
+        ShowListPage(PageObjectProductList(strPlayFileType), "productlist" & strPlayFileType)
     End Sub
 
     Public Sub ShowChapterList()
         If PageObjectChapterList Is Nothing Then
             PageObjectChapterList = New ChapterListPage
         End If
-        MainContentControl.Content = PageObjectChapterList
-        SetPageLastCheckInfo("chapterlist")
-        '確認済みになったページのバッジを消す
-        LoadWorker.UpdateNewArrivalsCountAllPage()
+        ShowListPage(PageObjectChapterList, "chapterlist")
     End Sub
 
     Public Sub ShowRecordList()
         If PageObjectRecordList Is Nothing Then
             PageObjectRecordList = New RecordListPage
         End If
-        MainContentControl.Content = PageObjectRecordList
-        SetPageLastCheckInfo("recordlist")
-        '確認済みになったページのバッジを消す
+        ShowListPage(PageObjectRecordList, "recordlist")
+    End Sub
+
+    '一覧ページを表示し、確認日時を記録して、確認済みになったページのバッジを消す
+    Private Sub ShowListPage(objPage As Page, strPageName As String)
+        MainContentControl.Content = objPage
+        SetPageLastCheckInfo(strPageName)
         LoadWorker.UpdateNewArrivalsCountAllPage()
     End Sub
 
