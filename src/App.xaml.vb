@@ -9,6 +9,8 @@ Partial Public Class App
 
     Private strSettingsFilePath As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\LorvaRio\movieplayer-settings.xml"
     Private objSettings As New MainClass.MoviePlayerSettings
+    'ウインドウが閉じるとMainWindowはNothingになるため、保存用に保持する
+    Private objMainWindow As Window
 
     Private Sub App_Startup(ByVal sender As Object, ByVal e As StartupEventArgs) Handles Me.Startup
         If File.Exists(strSettingsFilePath) Then
@@ -28,15 +30,16 @@ Partial Public Class App
         End If
 
         Me.MainWindow = objWindow
+        objMainWindow = objWindow
         objWindow.Show()
     End Sub
 
     Private Sub App_Exit(ByVal sender As Object, ByVal e As ExitEventArgs) Handles Me.Exit
         With objSettings
-            .MainWindowTop = Me.MainWindow.Top
-            .MainWindowLeft = Me.MainWindow.Left
-            .MainWindowWidth = Me.MainWindow.Width
-            .MainWindowHeight = Me.MainWindow.Height
+            .MainWindowTop = objMainWindow.Top
+            .MainWindowLeft = objMainWindow.Left
+            .MainWindowWidth = objMainWindow.Width
+            .MainWindowHeight = objMainWindow.Height
         End With
         WriteXmlFile(strSettingsFilePath, FileMode.Create, objSettings, GetType(MainClass.MoviePlayerSettings))
     End Sub

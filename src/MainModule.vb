@@ -236,25 +236,17 @@ Module MainModule
         MainContentControl.Content = PageObjectNavigatePage
     End Sub
 
+    'ヘルプ・利用規約・お知らせは、表示のたびにネットワークを確認して読み込むため毎回作る
     Public Sub ShowHelpPage()
-        If PageObjectHelpPage Is Nothing Then
-            PageObjectHelpPage = New HelpPage
-        End If
-        MainContentControl.Content = PageObjectHelpPage
+        MainContentControl.Content = New HelpPage
     End Sub
 
     Public Sub ShowAgreementPage()
-        If PageObjectAgreementPage Is Nothing Then
-            PageObjectAgreementPage = New AgreementPage
-        End If
-        MainContentControl.Content = PageObjectAgreementPage
+        MainContentControl.Content = New AgreementPage
     End Sub
 
     Public Sub ShowInformationPage()
-        If PageObjectInformationPage Is Nothing Then
-            PageObjectInformationPage = New InformationPage
-        End If
-        MainContentControl.Content = PageObjectInformationPage
+        ShowListPage(New InformationPage, "informationpage")
     End Sub
 
     Public Sub ShowSettingsPage()
@@ -286,16 +278,16 @@ Module MainModule
         ShowListPage(PageObjectRecordList, "recordlist")
     End Sub
 
-    '一覧ページを表示し、確認日時を記録して、確認済みになったページのバッジを消す
+    '一覧ページ（お知らせも）を表示し、確認日時を記録して、確認済みになったページのバッジを消す
     Private Sub ShowListPage(objPage As Page, strPageName As String)
         MainContentControl.Content = objPage
         SetPageLastCheckInfo(strPageName)
         LoadWorker.UpdateNewArrivalsCountAllPage()
     End Sub
 
-    'コントロールの背景に画像を設定する
+    'コントロールの背景に画像を設定する（コードで作る BitmapImage にはベース URI が無いため pack URI にする）
     Public Sub SetBackgroundImage(objControl As Control, strImagePath As String)
-        objControl.Background = New ImageBrush(New BitmapImage(New Uri(strImagePath, UriKind.Relative)))
+        objControl.Background = New ImageBrush(New BitmapImage(New Uri("pack://application:,,," & strImagePath)))
     End Sub
 #End Region
 

@@ -9,9 +9,6 @@ Module PageObjects
     Public PageObjectRecordList As RecordListPage
     '商品一覧（種類 "ppv"・"download" ごと）
     Public PageObjectProductList As New Dictionary(Of String, ProductListPage)
-    Public PageObjectHelpPage As HelpPage
-    Public PageObjectAgreementPage As AgreementPage
-    Public PageObjectInformationPage As InformationPage
     Public PageObjectSettingsPage As SettingsPage
     Public PageObjectMediaPlayer As MediaPlayer
     Public MediaPlayerControl As MediaPlayer
