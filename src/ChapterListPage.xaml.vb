@@ -52,7 +52,7 @@ Partial Public Class ChapterListPage
         SetListItems()
     End Sub
 
-    'チャプター１件につき１行（タイトルはコンテンツ名、サブテキストは位置）
+    'チャプター１件につき１行（タイトルはコンテンツ名、名前がまだ無い場合はコンテンツID。サブテキストは位置）
     Private Sub SetListItems()
         Dim objItems As New MainClass.ContentsListBoxItems
         Dim strChapterListPath As String = GetContentsPath() & "\chapterlist-all.xml"
@@ -65,7 +65,8 @@ Partial Public Class ChapterListPage
             Next
 
             For Each objChapterData As MainClass.ChapterData In ReadXmlFile(strChapterListPath, GetType(MainClass.ChapterData()))
-                objItems.Add(New MainClass.ContentsListBoxItem(objChapterData.ContentsID, objChapterData.SiteKB, objContentsNames(objChapterData.ContentsID),
+                objItems.Add(New MainClass.ContentsListBoxItem(objChapterData.ContentsID, objChapterData.SiteKB,
+                                                               If(objContentsNames.ContainsKey(objChapterData.ContentsID), objContentsNames(objChapterData.ContentsID), objChapterData.ContentsID.ToString()),
                                                                TimeSpan.FromMilliseconds(objChapterData.PositionMilliSec).ToString("h\:mm\:ss")))
             Next
         End If

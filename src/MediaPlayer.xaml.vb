@@ -236,6 +236,8 @@ Partial Public Class MediaPlayer
 		medMain.Stop()
 		objPlayTimer.Stop()
 		blnPlaying = False
+		'全画面のまま閉じると戻すボタンが隠れるため、全画面を解除する
+		If Windows.Application.Current.MainWindow.WindowStyle = Windows.WindowStyle.None Then btnFullScreen_Click(sender, e)
 		MediaPlayerControl.Visibility = Windows.Visibility.Collapsed
 	End Sub
 #End Region

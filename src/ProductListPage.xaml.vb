@@ -62,23 +62,28 @@ Partial Public Class ProductListPage
                     .DRMSessionVars = DRMSessionVars
                 End With
 
-                SendHttpXmlRequest(MoviePlayerURL & "?mode=getproductlist", _
-                                   objRequest, GetType(MainClass.MoviePlayerGetProductListRequest), GetType(MainClass.MoviePlayerGetProductListResponse), _
-                                   "", _
-                                   Sub(objResponseObject As Object)
-                                       Dim objResponse As MainClass.MoviePlayerGetProductListResponse = objResponseObject
-                                       If objResponse.Status = "NG" Then
-                                           Me.ctlAlertDialogBox.Show(objResponse.Message, Nothing)
-                                           Exit Sub
-                                       End If
+                Try
+                    SendHttpXmlRequest(MoviePlayerURL & "?mode=getproductlist", _
+                                       objRequest, GetType(MainClass.MoviePlayerGetProductListRequest), GetType(MainClass.MoviePlayerGetProductListResponse), _
+                                       "", _
+                                       Sub(objResponseObject As Object)
+                                           Dim objResponse As MainClass.MoviePlayerGetProductListResponse = objResponseObject
+                                           If objResponse.Status = "NG" Then
+                                               Me.ctlAlertDialogBox.Show(objResponse.Message, Nothing)
+                                               Exit Sub
+                                           End If
 
-                                       LoadWorker.AddContentsList(objResponse.ContentsList)
-                                       For Each objKeiyakuData As MainClass.KeiyakuData In objResponse.KeiyakuList
-                                           objItems.Add(New MainClass.ContentsListBoxItem(objKeiyakuData.ContentsID, 0, GetContentsName(objKeiyakuData.ContentsID),
-                                                                                          objKeiyakuData.ProductTypeName,
-                                                                                          GetTextResource("ProductList_PlayLimitDate") & objKeiyakuData.PlayLimitDate))
-                                       Next
-                                   End Sub)
+                                           LoadWorker.AddContentsList(objResponse.ContentsList)
+                                           For Each objKeiyakuData As MainClass.KeiyakuData In objResponse.KeiyakuList
+                                               objItems.Add(New MainClass.ContentsListBoxItem(objKeiyakuData.ContentsID, 0, GetContentsName(objKeiyakuData.ContentsID),
+                                                                                              objKeiyakuData.ProductTypeName,
+                                                                                              GetTextResource("ProductList_PlayLimitDate") & objKeiyakuData.PlayLimitDate))
+                                           Next
+                                       End Sub)
+                Catch ex As Net.WebException
+                    '通信できない場合
+                    Me.ctlAlertDialogBox.Show(GetTextResource("General_NotConnectInternet"), Nothing)
+                End Try
 
             Case "download"
                 For Each objDownloadData As MainClass.DownloadData In LoadWorker.DownloadListSource

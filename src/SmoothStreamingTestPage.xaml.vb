@@ -11,18 +11,32 @@ Partial Public Class SmoothStreamingTestPage
     Public Sub New()
         InitializeComponent()
 
-        'データフォルダ\<会員>\contents\<ID>\dash\<ストリーミングID>\<フォルダ>\stream.ismc の最初の1件を再生する
-        If IO.Directory.Exists(DataSavePath(0)) Then
-            For Each strManifest As String In IO.Directory.GetFiles(DataSavePath(0), "stream.ismc", IO.SearchOption.AllDirectories)
-                Dim strParts() As String = strManifest.Substring(DataSavePath(0).TrimEnd("\"c).Length + 1).Split("\"c)
-                If strParts.Length = 7 AndAlso strParts(1) = "contents" AndAlso Regex.IsMatch(strParts(2), "^[0-9]+$") AndAlso strParts(3) = "dash" Then
+        'ISO_StorageCache が探すフォルダ（ログイン会員と関連会員）の contents\<ID>\dash\<ストリーミングID>\<フォルダ>\stream.ismc の最初の1件を再生する
+        Dim lstMemberID As New List(Of String)
+        If DRMSessionUser <> "" Then lstMemberID.Add(DRMSessionUser)
+        For Each objRelateUser As MainClass.RelateUserData In RelateUserList
+            lstMemberID.Add(objRelateUser.MemberID)
+        Next
+        For Each strMemberID As String In lstMemberID
+            Dim strContentsFolder As String = DataSavePath(0) & "\" & strMemberID & "\contents"
+            If Not IO.Directory.Exists(strContentsFolder) Then Continue For
+            For Each strManifest As String In IO.Directory.GetFiles(strContentsFolder, "stream.ismc", IO.SearchOption.AllDirectories)
+                Dim strParts() As String = strManifest.Substring(strContentsFolder.Length + 1).Split("\"c)
+                If strParts.Length = 5 AndAlso Regex.IsMatch(strParts(0), "^[0-9]+$") AndAlso strParts(1) = "dash" Then
                     medMain.SmoothStreamingCache = New ISO_StorageCache
-                    medMain.SmoothStreamingSource = New Uri("http://localhost/" & strParts(2) & "/dash/" & strParts(4) & "/" & strParts(5) & "/stream.ismc")
+                    medMain.SmoothStreamingSource = New Uri("http://localhost/" & strParts(0) & "/dash/" & strParts(2) & "/" & strParts(3) & "/stream.ismc")
                     Return
                 End If
             Next
-        End If
+        Next
 
+        ctlAlertDialogBox.Show(GetTextResource("SmoothStreamingTest_NoManifest"), Nothing)
+    End Sub
+#End Region
+
+#Region "Media"
+    'キャッシュがマニフェストを返せなかった場合
+    Private Sub medMain_MediaFailed(ByVal sender As Object, ByVal e As EventArgs) Handles medMain.MediaFailed
         ctlAlertDialogBox.Show(GetTextResource("SmoothStreamingTest_NoManifest"), Nothing)
     End Sub
 #End Region
