@@ -76,16 +76,21 @@ Module MainModule
     ''' contents\&lt;ID&gt; を持つユーザー（ログインユーザーまたは関連ユーザー）のデータフォルダ。無ければログインユーザーのもの
     ''' </summary>
     Public Function GetContentsPath(lngContentsID As Long) As String
-        Dim lstMemberID As New List(Of String) From {DRMSessionUser}
-        For Each objRelateUser As MainClass.RelateUserData In RelateUserList
-            lstMemberID.Add(objRelateUser.MemberID)
-        Next
-        For Each strMemberID As String In lstMemberID
+        For Each strMemberID As String In GetContentsMemberIDList()
             If Directory.Exists(DataSavePath(0) & "\" & strMemberID & "\contents\" & lngContentsID) Then
                 Return DataSavePath(0) & "\" & strMemberID
             End If
         Next
         Return GetContentsPath()
+    End Function
+
+    'コンテンツを探す会員（ログインユーザー、関連ユーザーの順）
+    Public Function GetContentsMemberIDList() As List(Of String)
+        Dim lstMemberID As New List(Of String) From {DRMSessionUser}
+        For Each objRelateUser As MainClass.RelateUserData In RelateUserList
+            lstMemberID.Add(objRelateUser.MemberID)
+        Next
+        Return lstMemberID
     End Function
 
     Public Function ReadXmlFile(strFilePath As String, objType As Type) As Object

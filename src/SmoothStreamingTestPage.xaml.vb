@@ -12,12 +12,7 @@ Partial Public Class SmoothStreamingTestPage
         InitializeComponent()
 
         'ISO_StorageCache が探すフォルダ（ログイン会員と関連会員）の contents\<ID>\dash\<ストリーミングID>\<フォルダ>\stream.ismc の最初の1件を再生する
-        Dim lstMemberID As New List(Of String)
-        If DRMSessionUser <> "" Then lstMemberID.Add(DRMSessionUser)
-        For Each objRelateUser As MainClass.RelateUserData In RelateUserList
-            lstMemberID.Add(objRelateUser.MemberID)
-        Next
-        For Each strMemberID As String In lstMemberID
+        For Each strMemberID As String In GetContentsMemberIDList()
             Dim strContentsFolder As String = DataSavePath(0) & "\" & strMemberID & "\contents"
             If Not IO.Directory.Exists(strContentsFolder) Then Continue For
             For Each strManifest As String In IO.Directory.GetFiles(strContentsFolder, "stream.ismc", IO.SearchOption.AllDirectories)
