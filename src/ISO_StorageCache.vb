@@ -72,6 +72,7 @@ Public Class ISO_StorageCache
                 Dim sr As IO.FileStream = IO.File.Open(myFile0, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim bytes As New IO.MemoryStream()
                 sr.CopyTo(bytes)
+                bytes.Position = 0
                 retval = New CacheResponse(fileinfo.Length, mimetype, hdr, bytes, CType(200, System.Net.HttpStatusCode), "OK", fileinfo.LastWriteTime, True)
 
                 sr.Close()
@@ -115,6 +116,7 @@ Public Class ISO_StorageCache
                         Dim sr As IO.FileStream = IO.File.Open(f, IO.FileMode.Open, IO.FileAccess.Read)
                         Dim bytes As New IO.MemoryStream()
                         sr.CopyTo(bytes)
+                        bytes.Position = 0
                         retval = New CacheResponse(fileinfo.Length, mediamime, hdr, bytes, CType(200, System.Net.HttpStatusCode), "OK", fileinfo.LastWriteTime, True)
 
                         sr.Close()

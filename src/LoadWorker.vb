@@ -234,6 +234,7 @@ Module LoadWorker
 
         ' 再生情報(リジュームリスト）
         Dim lobjResumeList As New List(Of MainClass.ResumeData)
+        Dim lobjResumeFilePathList As New List(Of String)
 
         For Each strDataPath In strDataFolderPath
             If Directory.Exists(strDataPath & "\contents") = True Then
@@ -285,9 +286,9 @@ Module LoadWorker
                     Dim objResumeData As MainClass.ResumeData = ReadXmlFile(strResumeFilePath, GetType(MainClass.ResumeData))
 
                     lobjResumeList.Add(objResumeData)
-                    ' The wait file is deleted as soon as its data is queued, before the request
-                    ' is sent. An NG response does not write it back.
-                    File.Delete(strResumeFilePath)
+                    ' The wait file is deleted only after an OK response, so an NG or failed
+                    ' request retries it next time.
+                    lobjResumeFilePathList.Add(strResumeFilePath)
                 Next
             End If
         Next
@@ -315,7 +316,12 @@ Module LoadWorker
 
                                        If objResponse.Status = "NG" Then
                                            PageObjectMainPage.Dispatcher.BeginInvoke(Sub() MessageBox.Show(GetTextResource("LoadingData_CantUpdateResumeData")))
+                                           Exit Sub
                                        End If
+
+                                       For Each strResumeFilePath As String In lobjResumeFilePathList
+                                           File.Delete(strResumeFilePath)
+                                       Next
                                    End Sub)
     End Sub
 #End Region
@@ -511,8 +517,8 @@ Module LoadWorker
     '章情報リストの取得
     Public WithEvents ChapterListLoadWorker As New Global.System.ComponentModel.BackgroundWorker
     ''' <summary>
-    ''' Unlike the record and new-arrivals loaders, this loader does not wait on
-    ''' DownloadListLoadWorker. It sends whatever DownloadListSource holds at that moment.
+    ''' Like the record loader, this loader waits on ChapterListSyncWorker and
+    ''' DownloadListLoadWorker before it reads DownloadListSource.
     ''' </summary>
     Private Sub ChapterListLoadWorker_DoWork(sender As Object, e As Global.System.ComponentModel.DoWorkEventArgs) Handles ChapterListLoadWorker.DoWork
         If OffineModeFlag = True Or _
@@ -521,6 +527,15 @@ Module LoadWorker
         End If
 
         If DRMSessionUser = "" Or DRMSessionVars = "" Then Exit Sub
+
+        '同時に１件の通信しかできない
+        If ChapterListSyncWorker.IsBusy = True Or DownloadListLoadWorker.IsBusy = True Then
+            ' Waits for the chapter sync, which reads chapterlist-all.xml before this code
+            ' overwrites it. Also waits for the download loader, whose list is read below.
+            Thread.Sleep(100)
+            ChapterListLoadWorker_DoWork(sender, e)
+            Exit Sub
+        End If
 
         'ダウンロード済み全てのコンテンツIDを収集
         Dim lobjDownloadList As New List(Of String)
@@ -560,9 +575,8 @@ Module LoadWorker
                                 Dim ContentsList As List(Of MainClass.ContentsData) = objResponse.ContentsList.ToList
 
                                 ' This overwrites chapterlist-all.xml, the file
-                                ' ChapterListSyncWorker sends as NewList. If it runs before a
-                                ' pending sync, it replaces the local edits that sync would have
-                                ' sent.
+                                ' ChapterListSyncWorker sends as NewList, so DoWork waits while
+                                ' that sync is busy.
                                 WriteXmlFile(strChapterListPath, FileMode.Create, ChapterList.ToArray, GetType(MainClass.ChapterData()))
                                 WriteXmlFile(strContentsListPath, FileMode.Create, ContentsList.ToArray, GetType(MainClass.ContentsData()))
                             End Sub)

@@ -2,6 +2,7 @@ Imports System.ComponentModel
 Imports System.IO
 Imports System.Net
 Imports System.Threading
+Imports System.Threading.Tasks
 Imports Xunit
 
 ''' <summary>
@@ -161,12 +162,19 @@ Public Class LoadWorkerTests
         Assert.True(File.Exists(strResumeFiles(0)) And File.Exists(strResumeFiles(1)))
 
         OffineModeFlag = False
+        ' Refused (the session has expired): they stay for the next run
+        Dim strSessionVars As String = DRMSessionVars
+        DRMSessionVars = "expired"
         RunWorker(ResumeListSyncWorker)
-        Assert.False(File.Exists(strResumeFiles(0)) Or File.Exists(strResumeFiles(1)))
+        Assert.True(File.Exists(strResumeFiles(0)) And File.Exists(strResumeFiles(1)))
 
-        ' The worker does not wait for the server's answer
+        DRMSessionVars = strSessionVars
+        RunWorker(ResumeListSyncWorker)
+
+        ' The worker does not wait for the server's answer; the files go once it is OK
         Dim ResumePos = Function(lngContentsID As Long) Ask(Of MainClass.MoviePlayerGetResumePosResponse)("getresumepos", New MainClass.MoviePlayerGetResumePosRequest With {.ContentsID = lngContentsID, .DRMSessionUser = DRMSessionUser, .DRMSessionVars = DRMSessionVars}).PositionMilliSec
         Assert.True(SpinWait.SpinUntil(Function() ResumePos(1001) = 61000 And ResumePos(1005) = 42000, 10000))
+        Assert.True(SpinWait.SpinUntil(Function() Not (File.Exists(strResumeFiles(0)) Or File.Exists(strResumeFiles(1))), 10000))
     End Sub
 
     <Fact>
@@ -207,6 +215,33 @@ Public Class LoadWorkerTests
 
         Assert.False(File.Exists(UserFile("chapterlist-update.xml")))
         Assert.Equal(8000.0, ReadList(Of MainClass.ChapterData)("chapterlist-all.xml").Single().PositionMilliSec)
+    End Sub
+
+    <Fact>
+    Public Sub ChapterListWaitsUntilTheSyncHasSentTheEdits()
+        LogIn()
+        WriteList("chapterlist-latest.xml", New MainClass.ChapterData() {})
+        WriteList("chapterlist-all.xml", {New MainClass.ChapterData With {.ContentsID = 1001, .PositionMilliSec = 5000}})
+        ' The sync is started first and held before it reads the files: the handler added here
+        ' runs before the module's, which is added when the worker is set
+        Dim objSyncWorker As BackgroundWorker = ChapterListSyncWorker
+        Dim objHold As New ManualResetEventSlim
+        Dim objHeldWorker As New BackgroundWorker
+        AddHandler objHeldWorker.DoWork, Sub(sender, e) objHold.Wait()
+        ChapterListSyncWorker = objHeldWorker
+        Try
+            Dim objSync As Task = Task.Run(Sub() RunWorker(objHeldWorker))
+            SpinWait.SpinUntil(Function() objHeldWorker.IsBusy)
+            Dim objLoad As Task = Task.Run(Sub() RunWorker(ChapterListLoadWorker))
+            ' Time for a loader that doesn't wait to write the server's list over the edits
+            objLoad.Wait(1000)
+            objHold.Set()
+            Task.WaitAll(objSync, objLoad)
+        Finally
+            ChapterListSyncWorker = objSyncWorker
+        End Try
+
+        Assert.Equal(5000.0, ReadList(Of MainClass.ChapterData)("chapterlist-all.xml").Single().PositionMilliSec)
     End Sub
 
     <Fact>

@@ -39,8 +39,6 @@ Namespace Global.Microsoft.Web.Media.SmoothStreaming
             Me.ContentLength = contentLength
             Me.ContentType = contentType
             Me.Headers = headers
-            ' 書き込み直後のストリームは末尾にあるので、読む側のために先頭へ戻す
-            If response IsNot Nothing AndAlso response.CanSeek Then response.Position = 0
             Me.Response = response
             Me.StatusCode = statusCode
             Me.StatusDescription = statusDescription
