@@ -39,9 +39,11 @@ Partial Public Class NavigatePage
         'ログインコントロールの更新
         txbSessionName.Text = DRMSessionName
         txbSessionName.Visibility = Windows.Visibility.Visible
-        ' Unlike the constructor, there is no empty check here. New Uri throws on an empty or
-        ' relative string, so SiteURL must already be set.
-        hlbSiteLink.NavigateUri = New Uri(SiteURL & "main/")
+        ' As in the constructor, the link is set only when SiteURL is set. New Uri throws on an
+        ' empty or relative string.
+        If SiteURL <> "" Then
+            hlbSiteLink.NavigateUri = New Uri(SiteURL & "main/")
+        End If
         btnLogin.Visibility = Windows.Visibility.Collapsed
 
         '商品リストの更新を開始
@@ -62,8 +64,10 @@ Partial Public Class NavigatePage
         'ログインコントロールの更新
         txbSessionName.Text = ""
         txbSessionName.Visibility = Windows.Visibility.Collapsed
-        ' New Uri throws if SiteURL is empty.
-        hlbSiteLink.NavigateUri = New Uri(SiteURL)
+        ' New Uri throws if SiteURL is empty, so the link is set only when it is set.
+        If SiteURL <> "" Then
+            hlbSiteLink.NavigateUri = New Uri(SiteURL)
+        End If
 
         'ログアウト時に新着情報は取得しないのでクリア
         LoadWorker.NewArrivalsInfoSource.Clear()
@@ -98,8 +102,11 @@ Partial Public Class NavigatePage
 
         'バージョンアップ通知でインフォメーションページの件数に1を加算
         If IsUpdateEndedVersionFlag Then
-            ' This assigns 1 and replaces any count already summed for "informationpage".
-            NewArrivalsCountBuffer("informationpage") = 1
+            ' This adds 1 to any count already summed for "informationpage".
+            If Not NewArrivalsCountBuffer.ContainsKey("informationpage") Then
+                NewArrivalsCountBuffer("informationpage") = 0
+            End If
+            NewArrivalsCountBuffer("informationpage") += 1
         End If
 
         'ボタンのバッジ表示をリセット
@@ -181,8 +188,12 @@ Partial Public Class NavigatePage
         ' give 1235.
         Dim ProcessMilliSec As Double = Math.Round(BackgroundLoadWorkerCompleteMilliSec - BackgroundLoadWorkerStartMilliSec)
 
-        'アナリティックス送信
-        GoogleAnalyticsSendTiming("データ通信", "起動時のLoading画面", ProcessMilliSec, "")
+        'アナリティックス送信（読込に失敗した場合は送らず、エラーを表示する）
+        If e.Error Is Nothing Then
+            GoogleAnalyticsSendTiming("データ通信", "起動時のLoading画面", ProcessMilliSec, "")
+        Else
+            Windows.MessageBox.Show(e.Error.Message)
+        End If
 
         '更新完了
         ctlLoadingBox.Hide()

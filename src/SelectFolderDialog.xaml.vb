@@ -81,9 +81,15 @@ Partial Public Class SelectFolderDialog
         Dim fso = System.Runtime.InteropServices.Automation.AutomationFactory.CreateObject("Scripting.FileSystemObject")
         ' The backslash is required because "C:" alone means the current directory on that drive,
         ' while "C:\" is its root.
-        Dim objFolder = fso.GetFolder(objParentData.FolderPath & "\")
+        Dim objSubFolders
+        Try
+            Dim objFolder = fso.GetFolder(objParentData.FolderPath & "\")
 
-        Dim objSubFolders = objFolder.SubFolders
+            objSubFolders = objFolder.SubFolders
+        Catch ex As Exception
+            ' 読めないフォルダー（アクセス権が無い、ドライブが読めない）は展開しない
+            Exit Sub
+        End Try
         For Each objSubFolder_loopVariable In objSubFolders
             Dim objSubFolder = objSubFolder_loopVariable
 
@@ -110,7 +116,7 @@ Partial Public Class SelectFolderDialog
             objParentData.TreeItems.Add(oDataItem)
 
             '目的のフォルダまでのパスが含まれている場合は、下層を追加する
-            If Not strTargetPath = "" And strTargetPath.IndexOf(strFullPath) = 0 Then
+            If Not strTargetPath = "" And (strTargetPath & "\").IndexOf(strFullPath & "\") = 0 Then
 
                 Dim objTreeView As Controls.TreeViewItem = Nothing
 
