@@ -20,10 +20,9 @@ Public Class ISO_StorageCache
     ''' EndRetrieve.
     ''' </summary>
     Public Function BeginRetrieve(request As CacheRequest, callback As AsyncCallback, state As Object) As IAsyncResult Implements ISmoothStreamingCache.BeginRetrieve
-        Dim response As CacheResponse = Nothing
         Dim ar As New CacheAsyncResult()
         ar.strUrl = request.CanonicalUri.ToString()
-        ar.Complete(response, True)
+        ar.Complete(Nothing, True)
         Return ar
     End Function
     Public Function EndRetrieve(ar As IAsyncResult) As CacheResponse Implements ISmoothStreamingCache.EndRetrieve
@@ -40,19 +39,19 @@ Public Class ISO_StorageCache
         Dim streamingid As String
         ' Expected path: /{id}/{any}/{streamingid}/{folder}/{file}; segment 1 is ignored.
         ' "/123/x/s1/v1/stream.ismc" splits into five parts, and fewer than five gives 404.
-        Dim tmp() As String = path.TrimStart("/"c).Split("/"c)
-        If tmp.Length < 5 Then
-            Return New CacheResponse(0, Nothing, Nothing, Nothing, CType(404, System.Net.HttpStatusCode), "Not Found", DateTime.Now, True)
+        Dim segments() As String = path.TrimStart("/"c).Split("/"c)
+        If segments.Length < 5 Then
+            Return New CacheResponse(0, Nothing, Nothing, Nothing, System.Net.HttpStatusCode.NotFound, "Not Found", DateTime.Now, True)
         End If
         ' A non-numeric first segment makes CLng throw instead of returning 404.
-        id = CLng(tmp(0))
-        streamingid = tmp(2)
-        sourcefolder = tmp(3)
-        sourcefile = tmp(4)
+        id = CLng(segments(0))
+        streamingid = segments(2)
+        sourcefolder = segments(3)
+        sourcefile = segments(4)
         ' These segments are joined into a disk path, so ones that are null, made only of dots
         ' or spaces, or contain \, / or : give 404.
         If Not HasOnlyPlainSegments(New String() {streamingid, sourcefolder}) Then
-            Return New CacheResponse(0, Nothing, Nothing, Nothing, CType(404, System.Net.HttpStatusCode), "Not Found", DateTime.Now, True)
+            Return New CacheResponse(0, Nothing, Nothing, Nothing, System.Net.HttpStatusCode.NotFound, "Not Found", DateTime.Now, True)
         End If
         Dim contentPath As String = GetContentsPath(id) + "\contents\" + id.ToString()
         filepath = contentPath + "\dash\" + streamingid + "\" + sourcefolder
@@ -61,19 +60,19 @@ Public Class ISO_StorageCache
         hdr.Item("Pragma") = "no-cache"
 
         ' Stays 404 unless a matching file is found and read below.
-        Dim retval As CacheResponse = New CacheResponse(0, Nothing, Nothing, Nothing, CType(404, System.Net.HttpStatusCode), "Not Found", DateTime.Now, True)
+        Dim retval As CacheResponse = New CacheResponse(0, Nothing, Nothing, Nothing, System.Net.HttpStatusCode.NotFound, "Not Found", DateTime.Now, True)
 
         If sourcefile = "stream.ismc" Then
-            Dim myFile0 As String
-            myFile0 = filepath + "\stream.ismc"
+            Dim manifestFile As String
+            manifestFile = filepath + "\stream.ismc"
             mimetype = "application/dash+xml"
-            If System.IO.File.Exists(myFile0) = True Then
-                Dim fileinfo As New IO.FileInfo(myFile0)
-                Dim sr As IO.FileStream = IO.File.Open(myFile0, IO.FileMode.Open, IO.FileAccess.Read)
+            If System.IO.File.Exists(manifestFile) = True Then
+                Dim fileinfo As New IO.FileInfo(manifestFile)
+                Dim sr As IO.FileStream = IO.File.Open(manifestFile, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim bytes As New IO.MemoryStream()
                 sr.CopyTo(bytes)
                 bytes.Position = 0
-                retval = New CacheResponse(fileinfo.Length, mimetype, hdr, bytes, CType(200, System.Net.HttpStatusCode), "OK", fileinfo.LastWriteTime, True)
+                retval = New CacheResponse(fileinfo.Length, mimetype, hdr, bytes, System.Net.HttpStatusCode.OK, "OK", fileinfo.LastWriteTime, True)
 
                 sr.Close()
                 sr.Dispose()
@@ -83,41 +82,41 @@ Public Class ISO_StorageCache
             End If
 
         Else
-            Dim v As String = ""
+            Dim param As String = ""
             ' Only the first "param=" item is used, and its value is taken without URL
             ' decoding.
-            For Each Match As String In uri.Query.TrimStart("?"c).Split("&"c)
-                Dim numMatch = Regex.Match(Match, "^param=(.*)$")
-                If numMatch.Success Then
-                    v = numMatch.Groups(1).Value
+            For Each queryItem As String In uri.Query.TrimStart("?"c).Split("&"c)
+                Dim paramMatch = Regex.Match(queryItem, "^param=(.*)$")
+                If paramMatch.Success Then
+                    param = paramMatch.Groups(1).Value
                     Exit For
                 End If
             Next
 
-            If v <> "" Then
+            If param <> "" Then
                 Dim dic As New Dictionary(Of String, String)
                 ' "fileno-3+fname-video/seg1.mp4" yields fileno=3 and fname=video/seg1.mp4.
                 ' Split limit 2 keeps later dashes in the value, and a repeated key keeps its
                 ' last value.
-                For Each m As String In v.Split("+"c)
-                    Dim t() As String = Split(m, "-", 2)
-                    If Not dic.ContainsKey(t(0).ToString()) Then dic.Add(t(0).ToString(), "")
-                    dic(t(0)) = t(1)
+                For Each item As String In param.Split("+"c)
+                    Dim keyValue() As String = Split(item, "-", 2)
+                    If Not dic.ContainsKey(keyValue(0)) Then dic.Add(keyValue(0), "")
+                    dic(keyValue(0)) = keyValue(1)
                 Next
                 If dic.ContainsKey("fileno") AndAlso dic.ContainsKey("fname") Then
-                    Dim t() As String = dic("fname").ToString().Split("/"c)
-                    Dim f As String = filepath + "\" + String.Join("\", t)
+                    Dim nameParts() As String = dic("fname").Split("/"c)
+                    Dim segmentPath As String = filepath + "\" + String.Join("\", nameParts)
                     Dim mediamime As String = "video/mp4"
                     ' An fname starting with "audio/" is served as audio; anything else is
                     ' served as video.
-                    If t(0) = "audio" Then mediamime = "audio/mp4"
-                    If HasOnlyPlainSegments(t) AndAlso System.IO.File.Exists(f) = True Then
-                        Dim fileinfo As New IO.FileInfo(f)
-                        Dim sr As IO.FileStream = IO.File.Open(f, IO.FileMode.Open, IO.FileAccess.Read)
+                    If nameParts(0) = "audio" Then mediamime = "audio/mp4"
+                    If HasOnlyPlainSegments(nameParts) AndAlso System.IO.File.Exists(segmentPath) = True Then
+                        Dim fileinfo As New IO.FileInfo(segmentPath)
+                        Dim sr As IO.FileStream = IO.File.Open(segmentPath, IO.FileMode.Open, IO.FileAccess.Read)
                         Dim bytes As New IO.MemoryStream()
                         sr.CopyTo(bytes)
                         bytes.Position = 0
-                        retval = New CacheResponse(fileinfo.Length, mediamime, hdr, bytes, CType(200, System.Net.HttpStatusCode), "OK", fileinfo.LastWriteTime, True)
+                        retval = New CacheResponse(fileinfo.Length, mediamime, hdr, bytes, System.Net.HttpStatusCode.OK, "OK", fileinfo.LastWriteTime, True)
 
                         sr.Close()
                         sr.Dispose()

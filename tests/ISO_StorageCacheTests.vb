@@ -59,7 +59,7 @@ Public Class ISO_StorageCacheTests
     <InlineData("http://localhost/123/dash/s1/v1/seg?param=fileno-1+fname-../v1/video1.mp4")>
     <InlineData("http://localhost/123/dash/s1/v1/seg?param=fname-video1.mp4")>
     Public Sub ShortPathsMissingFilesAndDotSegmentsGet404(strUrl As String)
-        Assert.Equal(CType(404, Net.HttpStatusCode), Retrieve(strUrl).StatusCode)
+        Assert.Equal(Net.HttpStatusCode.NotFound, Retrieve(strUrl).StatusCode)
     End Sub
 
 End Class
