@@ -11,7 +11,7 @@ Partial Public Class SelectFolderDialog
     Public Sub Show(strTitle As String, strMessage As String, objCallBackAction As Action(Of String), Optional strTargetPath As String = "")
 
         'コールバック保存
-        CallBackActon = objCallBackAction
+        CallBackAction = objCallBackAction
         ' When the user presses OK without clicking anything, the target path is returned as the
         ' selection.
         strLastSelectedPath = strTargetPath
@@ -29,11 +29,7 @@ Partial Public Class SelectFolderDialog
         ' AutomationFactory needs an out-of-browser app with elevated trust. Everything after this
         ' point is late-bound COM.
         fso = System.Runtime.InteropServices.Automation.AutomationFactory.CreateObject("Scripting.FileSystemObject")
-        Dim fsoDrives
-        fsoDrives = fso.Drives
-
-        For Each objDrive_loopVariable In fsoDrives
-            Dim objDrive = objDrive_loopVariable
+        For Each objDrive In fso.Drives
 
             'ドライブ状態をチェック
             If objDrive.IsReady = False Then
@@ -41,20 +37,20 @@ Partial Public Class SelectFolderDialog
                 Continue For
             End If
 
-            Dim strDrive_driveletter As String = objDrive.DriveLetter
+            Dim strDriveLetter As String = objDrive.DriveLetter
             Dim strDriveName As String = objDrive.VolumeName
             ' In FileSystemObject, DriveType 3 means a network (remote) drive.
             If objDrive.DriveType = 3 Then
                 'ネットワークドライブ
                 strDriveName = objDrive.ShareName
             End If
-            Dim strDrivePath As String = strDrive_driveletter & ":"
+            Dim strDrivePath As String = strDriveLetter & ":"
 
             'ドライブをTreeViewに追加
             Dim oParentDataItem As New TreeFolderItem()
             oParentDataItem.FolderPath = strDrivePath
             ' For example, a volume "Data" on D gives "Data（D:）" with full-width parentheses.
-            oParentDataItem.FolderName = strDriveName & "（" & strDrive_driveletter & ":）"
+            oParentDataItem.FolderName = strDriveName & "（" & strDriveLetter & ":）"
             trvFolderSelect.Items.Add(oParentDataItem)
 
             '目的のフォルダまでのパスが含まれている場合は、下層を追加する
@@ -90,8 +86,7 @@ Partial Public Class SelectFolderDialog
             ' 読めないフォルダー（アクセス権が無い、ドライブが読めない）は展開しない
             Exit Sub
         End Try
-        For Each objSubFolder_loopVariable In objSubFolders
-            Dim objSubFolder = objSubFolder_loopVariable
+        For Each objSubFolder In objSubFolders
 
             '隠しフォルダかどうか？
             Dim objFolderAttributes = GetFolderAttributes(objSubFolder.Attributes)
@@ -254,7 +249,7 @@ Partial Public Class SelectFolderDialog
 
     '★☆　Eevent ☆★
 
-    Private CallBackActon As Action(Of String) = Nothing
+    Private CallBackAction As Action(Of String) = Nothing
     Private strLastSelectedPath As String = ""
 
 
@@ -276,7 +271,7 @@ Partial Public Class SelectFolderDialog
     End Sub
 
     Private Sub btnFolderSelectOK_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnFolderSelectOK.Click
-        CallBackActon(strLastSelectedPath)
+        CallBackAction(strLastSelectedPath)
         Me.Visibility = Windows.Visibility.Collapsed
     End Sub
 
