@@ -1970,8 +1970,7 @@ Public Class MainClass
         Public Function CanExecute(parameter As Object) As Boolean Implements System.Windows.Input.ICommand.CanExecute
             ' OrElse short-circuits, so a missing CanExecuteHandler is never called and the
             ' command then counts as always executable.
-            Dim result = (IsNothing(CanExecuteHandler) OrElse CanExecuteHandler(parameter))
-            Return result
+            Return IsNothing(CanExecuteHandler) OrElse CanExecuteHandler(parameter)
         End Function
 
         Public Sub Execute(parameter As Object) Implements System.Windows.Input.ICommand.Execute

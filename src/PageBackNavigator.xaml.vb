@@ -47,7 +47,7 @@ Public Class PageBackNavigator
         Dim value As String = CStr(e.NewValue)
         ' The callback runs only when Title changes, so lblTitle keeps its XAML content until
         ' Title is first set. Nothing is shown as an empty label.
-        uc.lblTitle.Content = If(value Is Nothing, "", value.ToString())
+        uc.lblTitle.Content = If(value Is Nothing, "", value)
     End Sub
 
 

@@ -56,7 +56,7 @@ Private Shared Sub OnTitleChanged(ByVal d As DependencyObject, ByVal e As Depend
     Dim uc As PageTitleNavigator = DirectCast(d, PageTitleNavigator)
     Dim value As String = CStr(e.NewValue)
     ' Nothing is shown as empty. The label keeps its XAML content until Title first changes.
-    uc.lblTitle.Content = If(value Is Nothing, "", value.ToString())
+    uc.lblTitle.Content = If(value Is Nothing, "", value)
 End Sub
 
 

@@ -67,7 +67,7 @@ End Property
 Private Shared Sub OnButtonTitleChanged(ByVal d As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
     Dim uc As TopNavigationButton = DirectCast(d, TopNavigationButton)
     Dim value As String = CStr(e.NewValue)
-    uc.txtNavigateTitle.Text = If(value Is Nothing, "", value.ToString())
+    uc.txtNavigateTitle.Text = If(value Is Nothing, "", value)
 End Sub
 
 
