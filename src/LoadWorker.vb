@@ -571,14 +571,14 @@ Module LoadWorker
                                 Dim strChapterListPath As String = GetContentsPath() & "\chapterlist-all.xml"
                                 Dim strContentsListPath As String = GetContentsPath() & "\chapterlist-contents.xml"
 
-                                Dim ChapterList As List(Of MainClass.ChapterData) = objResponse.ChapterList.ToList
-                                Dim ContentsList As List(Of MainClass.ContentsData) = objResponse.ContentsList.ToList
+                                Dim lobjChapterList As List(Of MainClass.ChapterData) = objResponse.ChapterList.ToList
+                                Dim lobjContentsList As List(Of MainClass.ContentsData) = objResponse.ContentsList.ToList
 
                                 ' This overwrites chapterlist-all.xml, the file
                                 ' ChapterListSyncWorker sends as NewList, so DoWork waits while
                                 ' that sync is busy.
-                                WriteXmlFile(strChapterListPath, FileMode.Create, ChapterList.ToArray, GetType(MainClass.ChapterData()))
-                                WriteXmlFile(strContentsListPath, FileMode.Create, ContentsList.ToArray, GetType(MainClass.ContentsData()))
+                                WriteXmlFile(strChapterListPath, FileMode.Create, lobjChapterList.ToArray, GetType(MainClass.ChapterData()))
+                                WriteXmlFile(strContentsListPath, FileMode.Create, lobjContentsList.ToArray, GetType(MainClass.ContentsData()))
                             End Sub)
     End Sub
 #End Region
@@ -695,8 +695,8 @@ Module LoadWorker
             If File.Exists(strRecordListFilePath) = True And File.Exists(strContentsListFilePath) = True Then
                 RecordListSource.AddRange(ReadXmlFile(strRecordListFilePath, GetType(MainClass.RecordData())))
 
-                Dim objRecordList() As MainClass.ContentsData = ReadXmlFile(strContentsListFilePath, GetType(MainClass.ContentsData()))
-                AddContentsList(objRecordList)
+                Dim objContentsList() As MainClass.ContentsData = ReadXmlFile(strContentsListFilePath, GetType(MainClass.ContentsData()))
+                AddContentsList(objContentsList)
             End If
         Else
             'ダウンロード済み全てのコンテンツIDを収集
