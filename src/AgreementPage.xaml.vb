@@ -32,7 +32,7 @@ Public Class AgreementPage
 
         ' When offline mode is set or no network is available, the browser is hidden and only the
         ' alert shows.
-        If MainModule.OffineModeFlag = True Or Not System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable Then
+        If MainModule.OfflineModeFlag = True Or Not System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable Then
 
             webMain.Visibility = System.Windows.Visibility.Collapsed
 

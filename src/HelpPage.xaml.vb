@@ -15,7 +15,7 @@ Partial Public Class HelpPage
         Me.ctlLeftMenu.AddItem("agreement", New MainClass.LeftMenuItem("agreement", GetTextResource("Help_Terms"), "", New SolidColorBrush(Color.FromArgb(255, 244, 103, 0)), False))
 
         'ネットワークチェック
-        If OffineModeFlag = True Or System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
+        If OfflineModeFlag = True Or System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
             Me.webMain.Visibility = Visibility.Collapsed
             Me.ctlAlertDialogBox.Show(GetTextResource("General_NotConnectInternet"), Nothing)
             Return

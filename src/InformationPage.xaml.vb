@@ -14,7 +14,7 @@ Partial Public Class InformationPage
         Me.ctlLeftMenu.AddItem("information", New MainClass.LeftMenuItem("information", GetTextResource("PageName_Notice"), "", New SolidColorBrush(Color.FromArgb(255, 244, 103, 0)), True))
 
         'ネットワークチェック
-        If OffineModeFlag = True Or System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
+        If OfflineModeFlag = True Or System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
             Me.webMain.Visibility = Visibility.Collapsed
             Me.ctlAlertDialogBox.Show(GetTextResource("General_NotConnectInternet"), Nothing)
             ' Skips the initial load, so without a connection the page shows only the warning.

@@ -75,7 +75,7 @@ Module LoadWorker
 
         ' The cache file is used when offline mode is on or no network interface is available. If
         ' the file does not exist, the list stays empty.
-        If OffineModeFlag = True Or _
+        If OfflineModeFlag = True Or _
            Global.System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
 
             If File.Exists(strListFilePath) = True Then
@@ -151,7 +151,7 @@ Module LoadWorker
         Dim strDataPath As String = GetContentsPath()
         Dim strListFilePath As String = strDataPath & "\validkeiyaku-monthly.xml"
 
-        If OffineModeFlag = True Or _
+        If OfflineModeFlag = True Or _
            Global.System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
 
             If File.Exists(strListFilePath) = True Then
@@ -206,7 +206,7 @@ Module LoadWorker
     Private Sub ResumeListSyncWorker_DoWork(sender As Object, e As Global.System.ComponentModel.DoWorkEventArgs) Handles ResumeListSyncWorker.DoWork
         '再生情報の同期
 
-        If OffineModeFlag = True Or _
+        If OfflineModeFlag = True Or _
            Global.System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
             Exit Sub
         End If
@@ -445,7 +445,7 @@ Module LoadWorker
     ''' next time.
     ''' </summary>
     Private Sub ChapterListSyncWorker_DoWork(sender As Object, e As Global.System.ComponentModel.DoWorkEventArgs) Handles ChapterListSyncWorker.DoWork
-        If OffineModeFlag = True Or _
+        If OfflineModeFlag = True Or _
            Global.System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
             Exit Sub
         End If
@@ -521,7 +521,7 @@ Module LoadWorker
     ''' DownloadListLoadWorker before it reads DownloadListSource.
     ''' </summary>
     Private Sub ChapterListLoadWorker_DoWork(sender As Object, e As Global.System.ComponentModel.DoWorkEventArgs) Handles ChapterListLoadWorker.DoWork
-        If OffineModeFlag = True Or _
+        If OfflineModeFlag = True Or _
            Global.System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
             Exit Sub
         End If
@@ -588,7 +588,7 @@ Module LoadWorker
     Public WithEvents RecordListSyncWorker As New Global.System.ComponentModel.BackgroundWorker
 
     Private Sub RecordListSyncWorker_DoWork(sender As Object, e As Global.System.ComponentModel.DoWorkEventArgs) Handles RecordListSyncWorker.DoWork
-        If OffineModeFlag = True Or _
+        If OfflineModeFlag = True Or _
            Global.System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
             Exit Sub
         End If
@@ -688,7 +688,7 @@ Module LoadWorker
             Exit Sub
         End If
 
-        If OffineModeFlag = True Or _
+        If OfflineModeFlag = True Or _
            Global.System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
 
             ' Both cache files must exist. If only one exists, nothing is loaded.
@@ -752,7 +752,7 @@ Module LoadWorker
     Private Sub FavoriteListSyncWorker_DoWork(sender As Object, e As Global.System.ComponentModel.DoWorkEventArgs) Handles FavoriteListSyncWorker.DoWork
         'お気に入り情報の同期
 
-        If OffineModeFlag = True Or _
+        If OfflineModeFlag = True Or _
            Global.System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
             Exit Sub
         End If
@@ -883,7 +883,7 @@ Module LoadWorker
         End If
 
         ' Offline, the other pages' counts come from the last saved server response.
-        If OffineModeFlag = True Or _
+        If OfflineModeFlag = True Or _
            Global.System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable = False Then
             If File.Exists(strNewArrivalsInfoFilePath) = True Then
                 Dim newArrivalsInfo() As MainClass.NewArrivalsInfo

@@ -58,7 +58,7 @@ Partial Public Class LoginDialog
                                    RelateUserList = objResponse.RelateUserList.ToList
 
                                    Me.Hide()
-                                   PageObjectNavigatePage.ContorlLoginView()
+                                   PageObjectNavigatePage.ControlLoginView()
                                End Sub)
         Catch ex As Net.WebException
             '通信できない場合

@@ -23,7 +23,7 @@ Module MainModule
     Public AnalyticsURL As String = GetAppSetting("AnalyticsURL")
 
     'オフラインモード
-    Public OffineModeFlag As Boolean = False
+    Public OfflineModeFlag As Boolean = False
 
     'バージョンアップ終了通知（更新確認は Silverlight のホストが行っていたため常に False）
     Public IsUpdateEndedVersionFlag As Boolean = False

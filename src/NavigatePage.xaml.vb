@@ -29,7 +29,7 @@ Partial Public Class NavigatePage
     End Sub
 
     '大体のセッションに関わる変数をセットした後にログインビューへ更新する
-    Public Sub ContorlLoginView()
+    Public Sub ControlLoginView()
 
         ' The previous session's lists are dropped before the new sync fills them.
         PageObjectProductList.Clear()
@@ -55,7 +55,7 @@ Partial Public Class NavigatePage
     End Sub
 
     'ログアウト時に表示を元に戻す
-    Public Sub ContorlLogoutView()
+    Public Sub ControlLogoutView()
 
         PageObjectProductList.Clear()
         PageObjectChapterList = Nothing
@@ -204,7 +204,7 @@ Partial Public Class NavigatePage
     Private Sub tnbProductList_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles tnbProductList.Click
         ' Uses downloaded files when offline mode is on or no network is available, otherwise
         ' "ppv".
-        Dim PlayFileType As String = IIf(OffineModeFlag = True Or NetworkInterface.GetIsNetworkAvailable = False, "download", "ppv")
+        Dim PlayFileType As String = IIf(OfflineModeFlag = True Or NetworkInterface.GetIsNetworkAvailable = False, "download", "ppv")
         ShowProductList(PlayFileType)
 
     End Sub
@@ -256,12 +256,12 @@ Partial Public Class NavigatePage
     End Sub
 
     Private Sub chkOfflineMode_Checked(sender As Object, e As System.Windows.RoutedEventArgs) Handles chkOfflineMode.Checked
-        OffineModeFlag = True
+        OfflineModeFlag = True
 
     End Sub
 
     Private Sub chkOfflineMode_Unchecked(sender As Object, e As System.Windows.RoutedEventArgs) Handles chkOfflineMode.Unchecked
-        OffineModeFlag = False
+        OfflineModeFlag = False
 
     End Sub
 

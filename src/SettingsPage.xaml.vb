@@ -51,7 +51,7 @@ Partial Public Class SettingsPage
         DRMSessionName = ""
         RelateUserList.Clear()
 
-        PageObjectNavigatePage.ContorlLogoutView()
+        PageObjectNavigatePage.ControlLogoutView()
         ShowNavigatePage()
     End Sub
 #End Region

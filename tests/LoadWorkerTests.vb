@@ -27,7 +27,7 @@ Public Class LoadWorkerTests
 
         MoviePlayerURL = strPrefix & "player/api"
         DataSavePath(0) = Path.Combine(Path.GetTempPath(), "lorvario-worker-" & Guid.NewGuid().ToString("N"))
-        OffineModeFlag = False
+        OfflineModeFlag = False
         DRMSessionUser = ""
         DRMSessionVars = ""
         RelateUserList.Clear()
@@ -133,7 +133,7 @@ Public Class LoadWorkerTests
         Assert.Equal("K0000005", ValidKeiyakuInfo(1005).KeiyakuID)
 
         objServer.Stop()
-        OffineModeFlag = True
+        OfflineModeFlag = True
         RunWorker(ValidKeiyakuLoadWorker)
         Assert.Equal({1001L, 1005L}, ValidKeiyakuSource.Select(Function(x) x.ContentsID))
     End Sub
@@ -145,7 +145,7 @@ Public Class LoadWorkerTests
         Assert.Equal("M001", MonthlyInfoSource.Single().MonthlyID)
 
         objServer.Stop()
-        OffineModeFlag = True
+        OfflineModeFlag = True
         RunWorker(MonthlyInfoLoadWorker)
         Assert.Equal("M001", MonthlyInfoSource.Single().MonthlyID)
     End Sub
@@ -157,11 +157,11 @@ Public Class LoadWorkerTests
         WriteXmlFile(strResumeFiles(0), FileMode.Create, New MainClass.ResumeData With {.ContentsID = 1001, .PositionMilliSec = 61000, .StopDate = "20240601000000"}, GetType(MainClass.ResumeData))
         WriteXmlFile(strResumeFiles(1), FileMode.Create, New MainClass.ResumeData With {.ContentsID = 1005, .PositionMilliSec = 42000, .StopDate = "20240601000000"}, GetType(MainClass.ResumeData))
 
-        OffineModeFlag = True
+        OfflineModeFlag = True
         RunWorker(ResumeListSyncWorker)
         Assert.True(File.Exists(strResumeFiles(0)) And File.Exists(strResumeFiles(1)))
 
-        OffineModeFlag = False
+        OfflineModeFlag = False
         ' Refused (the session has expired): they stay for the next run
         Dim strSessionVars As String = DRMSessionVars
         DRMSessionVars = "expired"
@@ -266,7 +266,7 @@ Public Class LoadWorkerTests
         Assert.Equal(7000.0, ReadList(Of MainClass.RecordData)("recordlist-all.xml").Single().RecordEndMilliSec)
 
         objServer.Stop()
-        OffineModeFlag = True
+        OfflineModeFlag = True
         ContentsList.Clear()
         RunWorker(RecordListLoadWorker)
         Assert.Equal(7000.0, RecordListSource.Single().RecordEndMilliSec)
@@ -313,7 +313,7 @@ Public Class LoadWorkerTests
         lobjCache.Insert(0, New MainClass.NewArrivalsInfo With {.PageName = "productlistdownload", .NewArrivalsCount = 9, .CheckDate = "29990101000000"})
         WriteList("newarrivalsinfo-list.xml", lobjCache.ToArray)
         objServer.Stop()
-        OffineModeFlag = True
+        OfflineModeFlag = True
         RunWorker(NewArrivalsInfoLoadWorker)
 
         Assert.Equal(1L, GetNewArrivalsCount("productlistdownload"))
